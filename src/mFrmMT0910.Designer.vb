@@ -1,0 +1,44 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class mFrmMT0910
+	Inherits System.Windows.Forms.Form
+#Region "Windows フォーム デザイナで生成されたコード "
+
+	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+		If disposing Then
+			If Not components Is Nothing Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(disposing)
+	End Sub
+
+	'Windows フォーム デザイナで必要です。
+	Private components As System.ComponentModel.IContainer
+
+	'メモ: 以下のプロシージャは Windows フォーム デザイナで必要です。
+	'Windows フォーム デザイナを使用して変更できます。
+	'コード エディターを使って変更しないでください。
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.SuspendLayout()
+		'
+		'mFrmMT0910
+		'
+		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+		Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
+		Me.ClientSize = New System.Drawing.Size(104, 19)
+		Me.ControlBox = False
+		Me.ForeColor = System.Drawing.Color.White
+		Me.KeyPreview = True
+		Me.MaximizeBox = False
+		Me.MinimizeBox = False
+		Me.Name = "mFrmMT0910"
+		Me.ShowIcon = False
+		Me.ShowInTaskbar = False
+		Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+		Me.Tag = ""
+		Me.ResumeLayout(False)
+
+	End Sub
+#End Region 
+End Class
