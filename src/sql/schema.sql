@@ -1,0 +1,36 @@
+-- MT0910 schema for PostgreSQL: the tables, sequences and messages the program reads. No sample data.
+CREATE TABLE SYSTM (KAISYA integer PRIMARY KEY, NM varchar(60), ZIPCD varchar(10), ADDR1 varchar(60),
+  ADDR2 varchar(60), TEL varchar(20), FAX varchar(20), HAJIME integer, SIME integer);
+CREATE TABLE TENPO (KAISYA integer, CD integer, NAME varchar(40), FBANK varchar(40), FSTEN varchar(40),
+  KKUBN integer, FKOZA bigint, FNAME varchar(60), PRIMARY KEY (KAISYA, CD));
+CREATE TABLE BUMON (KAISYA integer, CD integer, NAME varchar(40), PRIMARY KEY (KAISYA, CD));
+CREATE TABLE SYOHN (KAISYA integer, TENPO integer, CD bigint, NAME varchar(60), PRIMARY KEY (KAISYA, TENPO, CD));
+CREATE TABLE SNAME (KAISYA integer, MAIN integer, SUB bigint, NAME varchar(60), VALUE1 numeric(15,2),
+  PRIMARY KEY (KAISYA, MAIN, SUB));
+CREATE TABLE KMF (KAISYA integer, CD bigint, NAME varchar(60), ZIPCD varchar(10), ADDR1 varchar(60),
+  ADDR2 varchar(60), ADDR3 varchar(60), TEL varchar(20), SIME integer, PRIMARY KEY (KAISYA, CD));
+CREATE TABLE URTZT (KAISYA integer NOT NULL, S_DATE integer NOT NULL, TENPO integer NOT NULL,
+  REGNO integer NOT NULL DEFAULT 0, DENP integer NOT NULL, KUBN integer NOT NULL, DKUBN integer NOT NULL DEFAULT 0,
+  KYAKU bigint NOT NULL, CCD bigint NOT NULL DEFAULT 0, DDATE integer NOT NULL DEFAULT 0,
+  URI numeric(15,2) NOT NULL DEFAULT 0, HENPIN numeric(15,2) NOT NULL DEFAULT 0, NYUKIN numeric(15,2) NOT NULL DEFAULT 0,
+  TAX numeric(15,2) NOT NULL DEFAULT 0, KURI numeric(15,2) NOT NULL DEFAULT 0,
+  BIKOU varchar(60) NOT NULL DEFAULT '', BIKOU1 varchar(60) NOT NULL DEFAULT '',
+  TANTO bigint NOT NULL DEFAULT 0, TNMTNO integer NOT NULL DEFAULT 0, PGMID varchar(10) NOT NULL DEFAULT '');
+CREATE INDEX URTZT_idx_1 ON URTZT (KAISYA, KYAKU, S_DATE);
+CREATE TABLE URTZM (KAISYA integer NOT NULL, S_DATE integer NOT NULL, TENPO integer NOT NULL,
+  REGNO integer NOT NULL DEFAULT 0, DENP integer NOT NULL, KUBN integer NOT NULL, KYAKU bigint NOT NULL,
+  GYO integer NOT NULL, JAN bigint NOT NULL DEFAULT 0, BUMON integer NOT NULL DEFAULT 0,
+  KOSU numeric(15,2) NOT NULL DEFAULT 0, TAXKUBN integer NOT NULL DEFAULT 0,
+  URI numeric(15,2) NOT NULL DEFAULT 0, HENPIN numeric(15,2) NOT NULL DEFAULT 0, UKINS numeric(15,2) NOT NULL DEFAULT 0,
+  URI_ZEINUKI numeric(15,2) NOT NULL DEFAULT 0, HENPIN_ZEINUKI numeric(15,2) NOT NULL DEFAULT 0,
+  UKIN numeric(15,2) NOT NULL DEFAULT 0);
+CREATE INDEX URTZM_idx_1 ON URTZM (KAISYA, KYAKU, S_DATE);
+CREATE TABLE MSG (NO integer PRIMARY KEY, MSG1 varchar(200));
+CREATE SEQUENCE URITZ_SEQ MAXVALUE 99999999 CYCLE;
+CREATE SEQUENCE SEIKY_SEQ MAXVALUE 99999999 CYCLE;
+CREATE SEQUENCE PRINT_SEQ MAXVALUE 99999999 CYCLE;
+INSERT INTO MSG (NO, MSG1) VALUES
+  (15, '該当するデータがありません。'),
+  (37, 'データを抽出しています。しばらくお待ちください。'),
+  (38, '売掛繰越を実行しています。しばらくお待ちください。'),
+  (90, '画面定義ファイルが読めません。処理を終了します。');
