@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.IO
-
 ''' <summary>
 ''' The common class behind gobjCommDB: the settings file, the database connection, the system
 ''' date, messages, sequence numbers and the log.
@@ -59,14 +57,14 @@ Public Class clsCommDB
     Private ReadOnly mSerializer As New Xml.Serialization.XmlSerializer(GetType(XmlIni))
 
     Private Function fnc初期設定_File() As String
-        Return Path.Combine(mstrPATH, C_初期設定_File.Replace("\", Path.DirectorySeparatorChar))
+        Return IO.Path.Combine(mstrPATH, C_初期設定_File.Replace("\", IO.Path.DirectorySeparatorChar))
     End Function
 
     ''' <summary>Reads the settings file; False when it is missing or unreadable.</summary>
     Public Function pfc共通開始(ByVal objForm As Object) As Boolean
         mstrSYSTEM_DIR = mstrPATH
         Try
-            Using sr As New StreamReader(fnc初期設定_File, Text.Encoding.UTF8)
+            Using sr As New IO.StreamReader(fnc初期設定_File, Text.Encoding.UTF8)
                 Xml初期設定 = CType(mSerializer.Deserialize(sr), XmlIni)
             End Using
         Catch ex As Exception
@@ -78,7 +76,7 @@ Public Class clsCommDB
 
     ''' <summary>Writes the settings back into the settings file.</summary>
     Public Sub psb共通終了()
-        Using sw As New StreamWriter(fnc初期設定_File, False, Text.Encoding.UTF8)
+        Using sw As New IO.StreamWriter(fnc初期設定_File, False, Text.Encoding.UTF8)
             mSerializer.Serialize(sw, Xml初期設定)
         End Using
     End Sub
@@ -140,9 +138,9 @@ Public Class clsCommDB
 
     ''' <summary>Adds a dated line to the log file XmlLOG in the folder XmlLOG_PATH.</summary>
     Public Sub psbログ出力(ByVal strMsg As String)
-        Dim strDir As String = Path.Combine(mstrPATH, Xml初期設定.XmlLOG_PATH.Replace("\", Path.DirectorySeparatorChar))
-        Directory.CreateDirectory(strDir)
-        File.AppendAllText(Path.Combine(strDir, Xml初期設定.XmlLOG), Format(Now, "yyyy/MM/dd HH:mm:ss") & " " & strMsg & vbCrLf)
+        Dim strDir As String = IO.Path.Combine(mstrPATH, Xml初期設定.XmlLOG_PATH.Replace("\", IO.Path.DirectorySeparatorChar))
+        IO.Directory.CreateDirectory(strDir)
+        IO.File.AppendAllText(IO.Path.Combine(strDir, Xml初期設定.XmlLOG), Format(Now, "yyyy/MM/dd HH:mm:ss") & " " & strMsg & vbCrLf)
     End Sub
 
 End Class

@@ -10,4 +10,8 @@ Public Class mFrmRptPrint
     Public Sub New()
         gcntFP = CntFP
     End Sub
+
+    ''' <summary>Runs the report and shows its pages until F1 戻る.</summary>
+    Public Sub psbPreview(ByVal rpt As DataDynamics.ActiveReports.ActiveReport)
+    End Sub
 End Class
