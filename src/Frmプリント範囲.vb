@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace Frmプリント範囲
+Namespace Global.Frmプリント範囲
 
     Public Structure udtCommandData
         Dim mstrConnand As String

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace Frm買掛売掛明細
+Namespace Global.Frm買掛売掛明細
 
     Public Structure udtPara基本
         Dim blnWhereFlag As Boolean

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace NnsTextBox
+Namespace Global.NnsTextBox
     ''' <summary>A TextBox that takes no more typing than mintMaxByte Shift_JIS bytes (0: no limit).</summary>
     Public Class NnsTextBox
         Inherits System.Windows.Forms.TextBox

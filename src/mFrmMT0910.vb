@@ -407,6 +407,8 @@ Partial Public Class mFrmMT0910
 
         '初期処理
         subXml_画面定義_Read()
+        ' An unreadable layout file has closed the form, and FormClosed has released the objects.
+        If gobjSystm Is Nothing Then Exit Sub
 
         'システムマスタデータの取得
         gobjSystm.subシステム_Clear_All()
@@ -421,6 +423,8 @@ Partial Public Class mFrmMT0910
     End Sub
 
     Private Sub FrmMT0910_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        ' Mono still raises Shown after Load has closed the form (unreadable layout file).
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
         ' Days 29 to 31 become 99, the month-end code, since 1 to 28 are the only fixed closing
         ' days accepted. Example: on the 30th the default is 99, and on the 15th it is 15.
         Dim intDay As Integer = CInt(Format(Now, "dd"))
@@ -2853,9 +2857,9 @@ Partial Public Class mFrmMT0910
                     ' The staff code from the range form is kept so that FormClosed can save it to
                     ' the settings.
                     glngIni担当者 = .glngIni担当者
+                    ' Closing the range form returns its ShowDialog in FrmMT0910_Shown, which closes
+                    ' this form; closing it here, inside the modal loop, leaves Mono's main loop running.
                     .Close()
-
-                    Me.Close()
                 Case C_F中止
                     mblnFrmChg_Cancel = True
 
