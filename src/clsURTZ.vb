@@ -37,6 +37,8 @@ Public Class clsURTZ
     End Sub
 
     Private Function fncExec(ByVal strSQL As String, ByVal ParamArray args() As Object) As Boolean
+        ' A transaction rolled back by an earlier failure of the run takes no more writes.
+        If mtrnOracle.Connection Is Nothing Then Return False
         Try
             Using cmd As New NpgsqlCommand(strSQL, mcnnMate, mtrnOracle)
                 For intI As Integer = 0 To args.Length - 1

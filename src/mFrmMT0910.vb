@@ -509,6 +509,8 @@ Partial Public Class mFrmMT0910
             ReDim .gudt項目Data(UBound(gudt項目Data) + 1)
             .gudt項目Data = gudt項目Data
 
+            Call subCommand_処理()
+
             ' The title comes from field 17 of the title line. Half- and full-width spaces are
             ' removed for the window text, so the default 売 掛 請 求 処 理 becomes 売掛請求処理.
             gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd

@@ -31,7 +31,10 @@ DISPLAY=":$(cat "$work/display")" MONO_IOMAP=all MT0910_TEST_PG="Host=127.0.0.1;
 rc=${PIPESTATUS[0]}
 python3 - "$work/results.xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
-a = ET.parse(sys.argv[1]).getroot().find("assembly")
+try:
+    a = ET.parse(sys.argv[1]).getroot().find("assembly")
+except OSError:
+    sys.exit("the test runner ended without results")
 print(f"{a.get('passed')} passed, {int(a.get('failed')) + int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
 PY
 exit $rc

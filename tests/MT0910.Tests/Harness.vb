@@ -16,6 +16,7 @@ Public Class Harness
     Private Shared mError As Exception
     Private Shared mWatch As Stopwatch
     Private Shared mInvoker As Control
+    Private Shared mForms As List(Of Form)
 
     Public Class Stp
         Public Cond As Func(Of Boolean)
@@ -101,6 +102,7 @@ Public Class Harness
         gobjSystm = New clsSystm : gobj日付管理 = New cls日付管理 : gFrmMs_Get = New mFrmMs_Get
         gFrm買掛売掛明細 = New Frm買掛売掛明細.mFrm買掛売掛明細 : gFrmプリント範囲 = New Frmプリント範囲.mFrmプリント範囲
         gFrm売掛繰越 = New mFrm売掛繰越 : mcnnMate = New NpgsqlConnection
+        mForms = New List(Of Form) From {gFrmMs_Get, gFrm買掛売掛明細, gFrmプリント範囲, gFrm売掛繰越}
         dtbKYAKU = New DataTable : gdtbMain = New DataTable : gdtbTotal = New DataTable : gdtbTenpo = New DataTable
         ReDim gudtCommandData(5) : ReDim gudt項目Data(16) : ReDim gudtチェックボックス項目Data(2)
         ReDim gudtラジオボックス項目Data(3) : ReDim gudt帳票ヘッダー項目Data(4)
@@ -159,6 +161,9 @@ Public Class Harness
             Finally
                 RemoveHandler Application.ThreadException, AddressOf OnThreadException
                 tmr.Stop()
+                ' Disposed here, not by the finalizer, which would take the process down under Mono.
+                mForms.ForEach(Sub(f) f.Dispose())
+                mInvoker.Dispose()
             End Try
         End Using
         If mError IsNot Nothing Then Throw New Exception("program run failed", mError)
