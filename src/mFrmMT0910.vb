@@ -2237,6 +2237,7 @@ Partial Public Class mFrmMT0910
 
             .gPara明細(16).blnGetFlag = True
             .gPara明細(17).blnGetFlag = True
+            .gPara明細(4).blnGetFlag = True
 
             .ShowDialog()
 
