@@ -8,6 +8,21 @@ Namespace Global.NnsTextBox
 
         Private Shared ReadOnly mEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
         Public mintMaxByte As Integer
+        Private mblnEnabled As Boolean = True
+
+        ''' <summary>
+        ''' The box's own setting. Under Mono a modal window over the form makes the inherited
+        ''' Enabled read False, which the code would take for a locked box.
+        ''' </summary>
+        Public Shadows Property Enabled As Boolean
+            Get
+                Return mblnEnabled
+            End Get
+            Set(ByVal value As Boolean)
+                mblnEnabled = value
+                MyBase.Enabled = value
+            End Set
+        End Property
 
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If mintMaxByte > 0 AndAlso Not Char.IsControl(e.KeyChar) Then

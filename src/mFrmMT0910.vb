@@ -3342,7 +3342,7 @@ Partial Public Class mFrmMT0910
                             ",店舗範囲 : " & Format(intTenpoFrom, "####0") & " ～ " & Format(intTenpoTo, "####0") & _
                             " ,対象締日 : " & .txtレポートFrom.Text & _
                             " ,締日 : " & .txt日付From.Text & _
-                            " ,得意先範囲 : " & Format(CInt(.txt得意先From.Text), "######0") & " ～ " & Format(CInt(.txt得意先To.Text), "######0") & _
+                            " ,得意先範囲 : " & Format(CLng(.txt得意先From.Text), "######0") & " ～ " & Format(CLng(.txt得意先To.Text), "######0") & _
                             " ,担当者 : " & Format(CInt(gFrmプリント範囲.CntHP.mcntHP_NAME(8)), "############0"))
             End With
         Else

@@ -4,7 +4,7 @@
 set -u
 root="$(cd "$(dirname "$0")/.." && pwd)"
 work="$(mktemp -d /tmp/mt0910-test.XXXXXX)"; chmod 755 "$work"
-port=55432
+port=$(python3 -c "import socket; s = socket.socket(); s.bind(('127.0.0.1', 0)); print(s.getsockname()[1])")
 cleanup() {
   [ -n "${xpid:-}" ] && kill "$xpid" 2>/dev/null
   runuser -u postgres -- /usr/lib/postgresql/15/bin/pg_ctl -D "$work/pg/data" -m fast stop >/dev/null 2>&1

@@ -41,7 +41,7 @@ Public Class CarryTests
         Dim strRows As String = "20260220/101/1/10000 20260320/101/1/13000 20260320/101/2/0 20260320/101/3/0 20260320/102/1/700 20260320/102/2/0 20260320/102/3/0 20260320/103/1/50"
         Assert.Equal(strRows, Carry())
         Assert.Equal("3 1 2", Harness.Scalar("SELECT count(DISTINCT DENP) || ' ' || count(DISTINCT DENP) FILTER (WHERE TENPO = 1) || ' ' || count(DISTINCT KYAKU || '/' || DENP) FILTER (WHERE TENPO <> 1) FROM URTZT WHERE KUBN = 0 AND S_DATE = 20260320 AND KYAKU < 103"))
-        Assert.Equal(7L, Harness.Scalar("SELECT count(*) FROM URTZT WHERE KUBN <> 0"))
+        Assert.Equal(6L, Harness.Scalar("SELECT count(*) FROM URTZT WHERE KUBN <> 0"))
         Assert.Equal({"売掛繰越は正常終了しました。"}, Harness.Messages.ToArray)
         Assert.Contains("MT0910, 売掛繰越実行 ,店舗範囲 : 1 ～ 3 ,対象締日 : 20 ,締日 : 2026/03/20 ,得意先範囲 : 0 ～", IO.File.ReadAllText(strLog))
 

@@ -197,6 +197,11 @@ Public Class Harness
             frmBox.Close()
             Return
         End If
+        ' With every window closed the loop should have ended; a lost quit would hang the run.
+        If Not Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible) AndAlso (mError IsNot Nothing OrElse mintNext >= mSteps.Count) Then
+            If mError Is Nothing Then mError = New Exception("no window is open, but the program's loop goes on")
+            Application.ExitThread()
+        End If
         If mError IsNot Nothing Then Return
         If mWatch.Elapsed.TotalSeconds > 90 Then
             Fail(New TimeoutException("timeout at step " & mintNext & If(mintNext < mSteps.Count, ": " & mSteps(mintNext).Text, "")))
