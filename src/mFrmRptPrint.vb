@@ -11,7 +11,8 @@ Public Class mFrmRptPrint
     Public WithEvents CntFP As New CntFP
     Private WithEvents pnlPage As New DoubleBufferedPanel
     Private WithEvents lstMark As New ListBox
-    Private mrpt As DataDynamics.ActiveReports.ActiveReport
+    ''' <summary>The report shown; its Pages hold what is drawn.</summary>
+    Public mrpt As DataDynamics.ActiveReports.ActiveReport
     ''' <summary>The page shown, from 0.</summary>
     Public mintPage As Integer
 
