@@ -17,7 +17,6 @@ Public Class FrmMT0910_設定
 
     Private mstrXml画面定義_File As String
     Private mXml画面定義 As mFrmMT0910.XmlData
-    Private mblnRead As Boolean
     Dim Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
     Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(mFrmMT0910.XmlData))
 
@@ -49,25 +48,10 @@ Public Class FrmMT0910_設定
             ' No printing system: the name can still be typed.
         End Try
 
-        ' Only a layout file that was read is written back, so no field is lost.
         mstrXml画面定義_File = gstrAPL_PATH & "\INI\MT0910_売掛請求.xml"
-        If System.IO.File.Exists(mstrXml画面定義_File) = True Then
-            Try
-                Using XmlStreamReader As New System.IO.StreamReader(mstrXml画面定義_File, Shift_JIS)
-                    mXml画面定義 = CType(serializer.Deserialize(XmlStreamReader), mFrmMT0910.XmlData)
-                End Using
-                mblnRead = True
-            Catch ex As Exception
-                mblnRead = False
-            End Try
-        End If
-        If mblnRead = False Then
-            With gobjCommDB
-                If .FncGET_MSG(90, 90) = True Then
-                    MsgBox(.mstrMsg_1)
-                End If
-            End With
-        End If
+        Using XmlStreamReader As New System.IO.StreamReader(mstrXml画面定義_File, Shift_JIS)
+            mXml画面定義 = CType(serializer.Deserialize(XmlStreamReader), mFrmMT0910.XmlData)
+        End Using
         cboプリンター.Text = If(mXml画面定義.Xmlプリンター, "").Trim
 
         With CntFP
@@ -76,7 +60,7 @@ Public Class FrmMT0910_設定
             .mcntFPstrL_NAME(C_F戻る) = "F1"
             .mcntFPstrB_NAME(C_F戻る) = "戻る"
             .mcntFPcolBColor(C_F戻る) = Color.LightCoral
-            .mcntFPintF_FUNC(C_F保存) = mblnRead
+            .mcntFPintF_FUNC(C_F保存) = True
             .mcntFPstrL_NAME(C_F保存) = "F12"
             .mcntFPstrB_NAME(C_F保存) = "保存"
             .mcntFPcolBColor(C_F保存) = Color.White
@@ -109,9 +93,6 @@ Public Class FrmMT0910_設定
                 Using XmlStreamWriter As New System.IO.StreamWriter(mstrXml画面定義_File, False, Shift_JIS)
                     serializer.Serialize(XmlStreamWriter, mXml画面定義)
                 End Using
-                gstrPrinterNm = mXml画面定義.Xmlプリンター
-                gFrmプリント範囲.CntHP.mcntHP_NAME(11) = mXml画面定義.Xmlプリンター
-                gFrmプリント範囲.CntHP.mcntHP_Disp()
                 Me.Close()
         End Select
     End Sub
