@@ -76,7 +76,7 @@ Public Class CntFP
             Case 1
                 For intI As Integer = 1 To 24
                     With mbtn(intI)
-                        .Text = mcntFPstrL_NAME(intI) & vbCrLf & mcntFPstrB_NAME(intI)
+                        .Text = mcntFPstrL_NAME(intI) & If(intI > 12, "", vbCrLf) & mcntFPstrB_NAME(intI)
                         .Visible = mcntFPstrB_NAME(intI) <> ""
                         .Enabled = mcntFPintF_FUNC(intI)
                         .BackColor = mcntFPcolBColor(intI)
