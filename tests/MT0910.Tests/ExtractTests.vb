@@ -112,13 +112,7 @@ Public Class ExtractTests
         Dim fncState As Func(Of String) = Function() $"{Harness.OpenForm(Of mFrm売掛繰越)() Is Nothing}/{gdtbTotal.Rows.Count}"
         Run({Harness.Type(Function() Range().txtレポートFrom, "88")}, AdHoc("2024/05/01", "2024/05/31", 2000, 1000),
             {Harness.Key(Of Frmプリント範囲.mFrmプリント範囲)(12), Harness.WaitFor(Function() Harness.Messages.Count > 0),
-             Harness.Act(Sub()
-                             strAfterError = fncState()
-                             ' Mono leaves the closed message box owned by the screen; its finalizer would lay the screen out later.
-                             For Each frm As Form In Range().OwnedForms
-                                 frm.Dispose()
-                             Next
-                         End Sub)},
+             Harness.Act(Sub() strAfterError = fncState())},
             AdHoc("2024/05/01", "2024/05/31", 5000, 6000),
             {Harness.Key(Of Frmプリント範囲.mFrmプリント範囲)(12), Harness.WaitFor(Function() Range().CntFP.mcntFPstrMsg.StartsWith("該当")),
              Harness.Act(Sub() strAfterEmpty = fncState() & "/" & Range().CntFP.mcntFPstrMsg)})

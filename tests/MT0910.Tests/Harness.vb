@@ -17,6 +17,7 @@ Public Class Harness
     Private Shared mWatch As Stopwatch
     Private Shared mInvoker As Control
     Private Shared mForms As List(Of Form)
+    Private Shared ReadOnly mBoxes As New List(Of Form)
 
     Public Class Stp
         Public Cond As Func(Of Boolean)
@@ -190,8 +191,14 @@ Public Class Harness
     End Sub
 
     Private Shared Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
-        Dim frmBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm")
+        ' A closed box is disposed while its owner lives: Mono's finalizer would lay out a disposed owner.
+        mBoxes.Where(Function(f) Not f.Visible).ToList.ForEach(Sub(f)
+                                                                   f.Dispose()
+                                                                   mBoxes.Remove(f)
+                                                               End Sub)
+        Dim frmBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible)
         If frmBox IsNot Nothing Then
+            mBoxes.Add(frmBox)
             Messages.Add(String.Join(" ", frmBox.GetType.GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                 Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(frmBox))).Where(Function(s) s <> "")))
             frmBox.Close()
