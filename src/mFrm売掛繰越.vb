@@ -75,8 +75,9 @@ Public Class mFrm売掛繰越
                 If intKey = 5 Then
                     gintSEIKYU_DATE = CInt(Replace(gFrmプリント範囲.txt日付To.Text, "/", ""))
                     gobjCommDB.pfcGetPrintSEQ_999()
-                    Dim frm As New mFrmRptPrint
-                    frm.psbPreview(New RptMT0910_S_Out)
+                    Using frm As New mFrmRptPrint
+                        frm.psbPreview(New RptMT0910_S_Out)
+                    End Using
                 End If
                 RaiseEvent Frm売掛繰越_Out(intKey)
         End Select

@@ -18,6 +18,7 @@ Public Class Harness
     Private Shared mInvoker As Control
     Private Shared mForms As List(Of Form)
     Private Shared ReadOnly mBoxes As New List(Of Form)
+    Private Shared ReadOnly mSeen As New List(Of Form)
 
     Public Class Stp
         Public Cond As Func(Of Boolean)
@@ -103,7 +104,7 @@ Public Class Harness
         gobjSystm = New clsSystm : gobj日付管理 = New cls日付管理 : gFrmMs_Get = New mFrmMs_Get
         gFrm買掛売掛明細 = New Frm買掛売掛明細.mFrm買掛売掛明細 : gFrmプリント範囲 = New Frmプリント範囲.mFrmプリント範囲
         gFrm売掛繰越 = New mFrm売掛繰越 : mcnnMate = New NpgsqlConnection
-        mForms = New List(Of Form) From {gFrmMs_Get, gFrm買掛売掛明細, gFrmプリント範囲, gFrm売掛繰越}
+        mForms = New List(Of Form) From {gFrm売掛繰越, gFrm買掛売掛明細, gFrmプリント範囲, gFrmMs_Get}
         dtbKYAKU = New DataTable : gdtbMain = New DataTable : gdtbTotal = New DataTable : gdtbTenpo = New DataTable
         ReDim gudtCommandData(5) : ReDim gudt項目Data(16) : ReDim gudtチェックボックス項目Data(2)
         ReDim gudtラジオボックス項目Data(3) : ReDim gudt帳票ヘッダー項目Data(4)
@@ -148,6 +149,7 @@ Public Class Harness
         ResetGlobals()
         Messages.Clear()
         mSteps = steps.ToList
+        mSeen.Clear()
         mintNext = 0
         mError = Nothing
         mWatch = Stopwatch.StartNew()
@@ -162,7 +164,9 @@ Public Class Harness
             Finally
                 RemoveHandler Application.ThreadException, AddressOf OnThreadException
                 tmr.Stop()
-                ' Disposed here, not by the finalizer, which would take the process down under Mono.
+                ' Disposed here, owned before owner, not by the finalizer, which would take the process
+                ' down under Mono once the owner is gone.
+                mForms.InsertRange(0, mSeen.AsEnumerable.Reverse)
                 mForms.ForEach(Sub(f) f.Dispose())
                 mInvoker.Dispose()
             End Try
@@ -191,6 +195,7 @@ Public Class Harness
     End Sub
 
     Private Shared Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+        mSeen.AddRange(Application.OpenForms.Cast(Of Form).Except(mSeen).ToList)
         ' A closed box is disposed while its owner lives: Mono's finalizer would lay out a disposed owner.
         mBoxes.Where(Function(f) Not f.Visible).ToList.ForEach(Sub(f)
                                                                    f.Dispose()
