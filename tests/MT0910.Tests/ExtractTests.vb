@@ -121,4 +121,20 @@ Public Class ExtractTests
         Assert.Equal("True/0", strAfterError)
         Assert.Equal("True/0/該当するデータがありません。", strAfterEmpty)
     End Sub
+
+    <Fact>
+    Public Sub QueryError_IsShown_AndTheRunEndsWithoutAGrid()
+        Seed()
+        Harness.Exec("ALTER TABLE URTZM RENAME COLUMN UKIN TO UKIN_X")
+        Run({Harness.Type(Function() Range().txt年月From, "2024/05"), Harness.Type(Function() Range().txtレポートFrom, "20"),
+             Harness.Act(Sub()
+                             Range().rbn1_2.Checked = True
+                             Range().chk2_1.Checked = True
+                         End Sub),
+             Harness.Key(Of Frmプリント範囲.mFrmプリント範囲)(12), Harness.WaitFor(Function() Harness.Messages.Count = 9)})
+        Assert.Contains("ukin", Harness.Messages(0))
+        Assert.Equal(4, Harness.Messages.Where(Function(s) s = "エラーが発生しましたので、処理を中止してください。").Count)
+        Assert.Equal("該当するデータがありません。", Harness.Messages.Last)
+        Assert.Null(Harness.OpenForm(Of mFrm売掛繰越)())
+    End Sub
 End Class
