@@ -109,9 +109,6 @@ Namespace Global.Frmプリント範囲
     Public Class mFrmプリント範囲
         Inherits Form
 
-        Private Const C_年月 As Integer = 2
-        Private Const C_日付 As Integer = 3
-
         Public Event Frmプリント範囲_ShownGo()
         Public Event Frmプリント範囲_Out(ByVal e As Integer)
         Public Event Frmプリント範囲_TxtIn(ByVal e As Integer)
@@ -278,23 +275,22 @@ Namespace Global.Frmプリント範囲
 
         ''' <summary>The first day of the billing month of txt年月From.</summary>
         Public Sub subSYyyyMm_To_SDate()
-            With gobj日付管理
-                .mintStart年月度 = CInt(Replace(txt年月From.Text, "/", ""))
-                .mintEnd年月度 = .mintStart年月度
-                .Fnc年月範囲取得()
-                txt日付From.Text = Format(.mintStart月日付, "0000/00/00")
-            End With
+            txt日付From.Text = Format(fnc年月範囲(txt年月From).mintStart月日付, "0000/00/00")
         End Sub
 
         ''' <summary>The last day of the billing month of txt年月To.</summary>
         Public Sub subEYyyyMm_To_EDate()
+            txt日付To.Text = Format(fnc年月範囲(txt年月To).mintEnd月日付, "0000/00/00")
+        End Sub
+
+        Private Function fnc年月範囲(ByVal txt As TextBox) As cls日付管理
             With gobj日付管理
-                .mintStart年月度 = CInt(Replace(txt年月To.Text, "/", ""))
+                .mintStart年月度 = CInt(Replace(txt.Text, "/", ""))
                 .mintEnd年月度 = .mintStart年月度
                 .Fnc年月範囲取得()
-                txt日付To.Text = Format(.mintEnd月日付, "0000/00/00")
             End With
-        End Sub
+            Return gobj日付管理
+        End Function
 
         ''' <summary>While txt日付From is hidden it holds the date of txt日付To.</summary>
         Private Sub sub日付From_Copy(ByVal sender As Object, ByVal e As EventArgs)
