@@ -127,10 +127,6 @@ End Class
 
 Public Class ReportPage
     Public ReadOnly Items As New List(Of PageItem)
-    ''' <summary>The texts of the page's text items, top to bottom, then left to right.</summary>
-    Public Function Texts() As List(Of String)
-        Return Items.Where(Function(it) it.Kind = ItemKind.Text).OrderBy(Function(it) it.Y).ThenBy(Function(it) it.X).Select(Function(it) it.Text).ToList()
-    End Function
 End Class
 
 Public Class ActiveReport
