@@ -97,7 +97,7 @@ Namespace Global.Frm買掛売掛明細
                 gblnCancel = True
             End Try
             If gintDataTableNo = 1 Then gudtOutTable_1 = dtb
-            Me.Close()
+            Me.DialogResult = DialogResult.OK ' ends ShowDialog whichever window is active
         End Sub
 
         ''' <summary>

@@ -1,11 +1,12 @@
 #!/usr/bin/env bash
-# Installs what is missing, builds the program and its tests, starts a private PostgreSQL and Xvfb, runs the xunit tests
+# Installs what is missing, builds the program and its tests, starts a private PostgreSQL and Xvfb with openbox, runs the xunit tests
 # under Mono and prints "N passed, N failed, N skipped". Exits with the runner's code.
 set -u
 root="$(cd "$(dirname "$0")/.." && pwd)"
 work="$(mktemp -d /tmp/mt0910-test.XXXXXX)"; chmod 755 "$work"
 port=$(python3 -c "import socket; s = socket.socket(); s.bind(('127.0.0.1', 0)); print(s.getsockname()[1])")
 cleanup() {
+  [ -n "${wmpid:-}" ] && kill "$wmpid" 2>/dev/null
   [ -n "${xpid:-}" ] && kill "$xpid" 2>/dev/null
   runuser -u postgres -- /usr/lib/postgresql/15/bin/pg_ctl -D "$work/pg/data" -m fast stop >/dev/null 2>&1
   rm -rf "$work"
@@ -24,6 +25,11 @@ runuser -u postgres -- /usr/lib/postgresql/15/bin/pg_ctl -D "$work/pg/data" -l "
 Xvfb -displayfd 3 -screen 0 1280x1024x24 -nolisten tcp -noreset 3>"$work/display" 2>/dev/null &
 xpid=$!
 for i in $(seq 50); do [ -s "$work/display" ] && break; sleep 0.1; done
+# A window manager activates windows as on a desktop.
+DISPLAY=":$(cat "$work/display")" openbox --sm-disable --startup "touch $work/wm" >/dev/null 2>&1 &
+wmpid=$!
+for i in $(seq 50); do [ -e "$work/wm" ] && break; sleep 0.1; done
+[ -e "$work/wm" ] || { echo "openbox did not start"; exit 1; }
 
 cd "$out"
 DISPLAY=":$(cat "$work/display")" MONO_IOMAP=all MT0910_TEST_PG="Host=127.0.0.1;Port=$port;Username=postgres" \

@@ -4,7 +4,7 @@
 ''' Test harness: a fresh PostgreSQL database per test (MT0910_TEST_PG names the server), the
 ''' settings file beside the runner (the program's gstrAPL_PATH), and a driver that starts the
 ''' program through its Main while a timer plays the user's steps one per tick. A message box that
-''' opens is recorded in Messages and closed.
+''' opens is recorded in Messages and answered OK.
 ''' </summary>
 Public Class Harness
     Public Shared ReadOnly PgBase As String = If(Environment.GetEnvironmentVariable("MT0910_TEST_PG"), "Host=127.0.0.1;Port=5432;Username=postgres")
@@ -181,9 +181,14 @@ Public Class Harness
 
     Private Shared Sub Fail(ByVal ex As Exception)
         If mError Is Nothing Then mError = ex
-        For Each frm As Form In Application.OpenForms.Cast(Of Form).Reverse.ToList
-            frm.Close()
-        Next
+    End Sub
+
+    ''' <summary>Ends the window shown last, a modal one through its DialogResult: Mono drops the Close() of a
+    ''' modal window while another modal window is the active one.</summary>
+    Private Shared Sub EndWindows()
+        Dim frm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+        If frm Is Nothing Then Return
+        If frm.Modal Then frm.DialogResult = DialogResult.Cancel Else frm.Close()
     End Sub
 
     Private Shared Sub Try_(ByVal st As Stp, ByVal a As Action)
@@ -201,12 +206,13 @@ Public Class Harness
                                                                    f.Dispose()
                                                                    mBoxes.Remove(f)
                                                                End Sub)
-        Dim frmBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible)
+        ' A box is recorded once: it may stay visible for a tick after its answer.
+        Dim frmBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible AndAlso Not mBoxes.Contains(f))
         If frmBox IsNot Nothing Then
             mBoxes.Add(frmBox)
             Messages.Add(String.Join(" ", frmBox.GetType.GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                 Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(frmBox))).Where(Function(s) s <> "")))
-            frmBox.Close()
+            frmBox.DialogResult = DialogResult.OK
             Return
         End If
         ' With every window closed the loop should have ended; a lost quit would hang the run.
@@ -214,7 +220,11 @@ Public Class Harness
             If mError Is Nothing Then mError = New Exception("no window is open, but the program's loop goes on")
             Application.ExitThread()
         End If
-        If mError IsNot Nothing Then Return
+        ' After a failure the windows end one a tick, the last shown first.
+        If mError IsNot Nothing Then
+            EndWindows()
+            Return
+        End If
         If mWatch.Elapsed.TotalSeconds > 90 Then
             Fail(New TimeoutException("timeout at step " & mintNext & If(mintNext < mSteps.Count, ": " & mSteps(mintNext).Text, "")))
             Return
