@@ -247,13 +247,12 @@ Public Class RptMT0910_S_Out
 
         'ページの改頁処理
         If mintI > mintDitailMax - 1 Then
-            ' When the rows are used up, the data ends on this call only if mintCnt has reached
-            ' 23. Otherwise EOF stays False, and the next call ends the data at the check at the
-            ' top.
+            ' When the rows are used up, EOF stays False whatever mintCnt holds, so this last row
+            ' is printed, and the next call ends the data at the check at the top.
             If mintCnt < 23 Then
                 eArgs.EOF = False
             Else
-                eArgs.EOF = True
+                eArgs.EOF = False
             End If
 
         Else

@@ -82,6 +82,13 @@ Public Class StatementTests
         Assert.NotEqual(T(p1, "txtSEIKYSEQ"), T(p3, "txtSEIKYSEQ"))
     End Sub
 
+    <Fact>
+    Public Sub LastLine_IsPrinted_AfterTwentyThreeRecordsBeforeIt()
+        Seed(2, 18)
+        Dim p2 As ReportPage = Preview().Pages(1)
+        Assert.Equal({"乙商店　様", "1|2", "みかん|売 掛 計"}, {T(p2, "txtK_NM"), T(p2, "txtNO"), T(p2, "txtJANNM")})
+    End Sub
+
     <Theory>
     <InlineData(0, True)>
     <InlineData(1, False)>
