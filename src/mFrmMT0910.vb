@@ -26,6 +26,8 @@ Partial Public Class mFrmMT0910
     Private mdecRec_Cnt As Decimal = Nothing
     Private mdecRec_Cnt_M As Decimal = Nothing
     Private mdecRec_Cnt_T As Decimal = Nothing
+    ''' <summary>Set by subErr_Syori, so that a later successful fetch does not count the run as found.</summary>
+    Private mblnErr As Boolean
     Private mTxtBox As NnsTextBox.NnsTextBox
 
     Private mintTag As Integer
@@ -2164,7 +2166,8 @@ Partial Public Class mFrmMT0910
             .gPara明細(1).blnGetFlag = True
 
             .ShowDialog()
-            ' On cancel only this fetch stops; the caller's loop goes on with the next step.
+            ' On cancel only this fetch stops; the caller's loop goes on with the next step, and
+            ' the run then shows no grid.
             If .gblnCancel = False Then
                 mdecRec_Cnt = 1
                 Call sub前残取得処理範囲_1(lngKyaku)
@@ -2796,11 +2799,12 @@ Partial Public Class mFrmMT0910
 
 
     ''' <summary>
-    ''' Resets the progress bar and message, and sets mdecRec_Cnt to 0.
+    ''' Resets the progress bar and message, and sets mdecRec_Cnt to 0 and mblnErr.
     ''' </summary>
     Private Sub subErr_Syori()
         MsgBox("エラーが発生しましたので、処理を中止してください。")
         mdecRec_Cnt = 0
+        mblnErr = True
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
@@ -3672,12 +3676,14 @@ Partial Public Class mFrmMT0910
         ' number) come before the tax row (99999998) and the slip row (99999999).
         Dim str順 As String = " KYAKUCD,TYPE,SDATE,TENPO,REGNO,DENP,KUBN,LINE  "
 
+        mblnErr = False
         If gblnFree = True Then
             Call subデータ取得処理実行_範囲()
         Else
             Call subデータ取得処理実行_締日()
 
         End If
+        If mblnErr Then mdecRec_Cnt = 0
 
         Dim DV As DataView = gdtbMain.DefaultView
         dtbwork = gdtbMain.Clone()

@@ -125,15 +125,17 @@ Public Class ExtractTests
     <Fact>
     Public Sub QueryError_IsShown_AndTheRunEndsWithoutAGrid()
         Seed()
-        Harness.Exec("ALTER TABLE URTZM RENAME COLUMN UKIN TO UKIN_X")
+        ' Item lines of 1001 fail to read; 1002's fetches after them succeed.
+        Harness.Exec("ALTER TABLE URTZM RENAME TO URTZM_DATA; ALTER TABLE URTZM_DATA RENAME COLUMN UKIN TO UKIN_X;
+            CREATE VIEW URTZM AS SELECT *, CASE WHEN KYAKU = 1001 THEN UKIN_X / 0 ELSE UKIN_X END AS UKIN FROM URTZM_DATA")
         Run({Harness.Type(Function() Range().txt年月From, "2024/05"), Harness.Type(Function() Range().txtレポートFrom, "20"),
              Harness.Act(Sub()
                              Range().rbn1_2.Checked = True
                              Range().chk2_1.Checked = True
                          End Sub),
-             Harness.Key(Of Frmプリント範囲.mFrmプリント範囲)(12), Harness.WaitFor(Function() Harness.Messages.Count = 9)})
-        Assert.Contains("ukin", Harness.Messages(0))
-        Assert.Equal(4, Harness.Messages.Where(Function(s) s = "エラーが発生しましたので、処理を中止してください。").Count)
+             Harness.Key(Of Frmプリント範囲.mFrmプリント範囲)(12), Harness.WaitFor(Function() Harness.Messages.Count = 5)})
+        Assert.Contains("division by zero", Harness.Messages(0))
+        Assert.Equal(2, Harness.Messages.Where(Function(s) s = "エラーが発生しましたので、処理を中止してください。").Count)
         Assert.Equal("該当するデータがありません。", Harness.Messages.Last)
         Assert.Null(Harness.OpenForm(Of mFrm売掛繰越)())
     End Sub
