@@ -1578,6 +1578,7 @@ Partial Public Class mFrmMT0910
                 End If
 
                 dROW.Item("LINE") = 99999998
+                subNewRow_Set(dROW, lngKyaku)
                 dROW.Item("KUBNNM") = Fnc区分名称(CInt(Row.Item("GKUBN")), "")
                 dROW.Item("JANNM") = "消費税等"
                 dROW.Item("URKEI") = CDec(Row.Item("U_ZZAN_TAX"))
@@ -1756,6 +1757,7 @@ Partial Public Class mFrmMT0910
                 dRw("DENP") = CInt(ROW.Item("GDENP"))      '伝票番号
                 dRw("KUBN") = CInt(ROW.Item("GKUBN"))
                 dRw("LINE") = 99999998
+                subNewRow_Set(dRw, lngKyaku)
 
                 dRw.Item("KUBNNM") = Fnc区分名称(CInt(ROW.Item("GKUBN")), "")
                 dRw.Item("JANNM") = "消費税等"

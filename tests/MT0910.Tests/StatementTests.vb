@@ -71,12 +71,12 @@ Public Class StatementTests
 
     <Fact>
     Public Sub MoreLinesThanAPageHolds_ContinueOnTheSameStatement()
-        Seed(2, 25)
+        Seed(2, 22)
         Dim rpt As ActiveReport = Preview()
         Assert.Equal(3, rpt.Pages.Count)
         Dim p1 As ReportPage = rpt.Pages(0), p2 As ReportPage = rpt.Pages(1), p3 As ReportPage = rpt.Pages(2)
         Assert.Equal(String.Join("|", Enumerable.Range(1, 22)), T(p1, "txtNO"))
-        Assert.Equal("23|24|25|26|27|28", T(p2, "txtNO"))
+        Assert.Equal("23|24|25", T(p2, "txtNO"))
         Assert.Equal({"甲商店　様", "\8,100", "1", "2", "乙商店　様", "1"}, {T(p2, "txtK_NM"), T(p2, "txtZAN"), T(p1, "txtSEQCount"), T(p2, "txtSEQCount"), T(p3, "txtK_NM"), T(p3, "txtSEQCount")})
         Assert.Equal(T(p1, "txtSEIKYSEQ"), T(p2, "txtSEIKYSEQ"))
         Assert.NotEqual(T(p1, "txtSEIKYSEQ"), T(p3, "txtSEIKYSEQ"))
