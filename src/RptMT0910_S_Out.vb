@@ -345,9 +345,12 @@ Public Class RptMT0910_S_Out
             Me.txtTEL.Visible = False
             Me.txtFAX.Visible = False
             fsBmp = New System.IO.FileStream(strFileName_Bmp, IO.FileMode.Open, IO.FileAccess.Read)
-            ' Image.FromStream needs its stream to stay open for as long as the image is in use,
-            ' so the stream is not closed here.
-            Me.Image.Image = CType(System.Drawing.Image.FromStream(CType(fsBmp, IO.Stream)), System.Drawing.Image)
+            ' Image.FromStream needs its stream for as long as the image is in use, so a copy is
+            ' shown, and the image read and its stream are closed.
+            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(CType(fsBmp, IO.Stream))
+                Me.Image.Image = New System.Drawing.Bitmap(img)
+            End Using
+            fsBmp.Close()
             fsBmp = Nothing
         ElseIf System.IO.File.Exists(strFileName_Jpg) Then
             Me.Image.Visible = True
@@ -357,8 +360,11 @@ Public Class RptMT0910_S_Out
             Me.txtTEL.Visible = False
             Me.txtFAX.Visible = False
             fsJpg = New System.IO.FileStream(strFileName_Jpg, IO.FileMode.Open, IO.FileAccess.Read)
-            ' The same rule as the bitmap branch applies: the stream stays open under the image.
-            Me.Image.Image = CType(System.Drawing.Image.FromStream(CType(fsJpg, IO.Stream)), System.Drawing.Image)
+            ' The same rule as the bitmap branch applies: a copy is shown, and the stream is closed.
+            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(CType(fsJpg, IO.Stream))
+                Me.Image.Image = New System.Drawing.Bitmap(img)
+            End Using
+            fsJpg.Close()
             fsJpg = Nothing
         Else
             Me.Image.Visible = False

@@ -1253,7 +1253,7 @@ Partial Public Class mFrmMT0910
         dROW.Item("URI") = 0
         dROW.Item("NYU") = 0
         dROW.Item("ZAN") = 0
-        dROW.Item("KUBNNM") = 0
+        dROW.Item("KUBNNM") = ""
         dROW.Item("JAN") = 0
         dROW.Item("JANNM") = ""
         dROW.Item("KOSU") = 0
@@ -1755,7 +1755,11 @@ Partial Public Class mFrmMT0910
                 dRw("TENPO") = CInt(ROW.Item("GTENPO"))       '店舗
                 dRw("REGNO") = CInt(ROW.Item("GREGNO"))      '取引先
                 dRw("DENP") = CInt(ROW.Item("GDENP"))      '伝票番号
-                dRw("KUBN") = CInt(ROW.Item("GKUBN"))
+                If CInt(ROW.Item("GKUBN")) = C_レジT Then
+                    dRw("KUBN") = CInt(ROW.Item("GDKUBN"))
+                Else
+                    dRw("KUBN") = CInt(ROW.Item("GKUBN"))
+                End If
                 dRw("LINE") = 99999998
                 subNewRow_Set(dRw, lngKyaku)
 
