@@ -247,13 +247,9 @@ Public Class RptMT0910_S_Out
 
         'ページの改頁処理
         If mintI > mintDitailMax - 1 Then
-            ' When the rows are used up, EOF stays False whatever mintCnt holds, so this last row
-            ' is printed, and the next call ends the data at the check at the top.
-            If mintCnt < 23 Then
-                eArgs.EOF = False
-            Else
-                eArgs.EOF = False
-            End If
+            ' When the rows are used up, EOF stays False, so this last row is printed, and the
+            ' next call ends the data at the check at the top.
+            eArgs.EOF = False
 
         Else
             ' The progress display advances only while rows remain.
@@ -271,7 +267,7 @@ Public Class RptMT0910_S_Out
         strBookMark = "(" & "お客様番号：" & Me.txtKYAKU_CD.Text & ")" & Me.txtK_NM.Text
         Me.Detail.AddBookmark(strBookMark)
         ' mintCnt counts formatted detail records. It goes back to 0 once the running line number
-        ' reaches 22 while rows remain, and FetchData compares it with 23 when the rows run out.
+        ' reaches 22 while rows remain.
         mintCnt = mintCnt + 1
         If mintI > mintDitailMax - 1 Then
             If mintCnt < 23 Then
