@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Global.Frmプリント範囲
 
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     ''' <summary>One item line of the layout file.</summary>

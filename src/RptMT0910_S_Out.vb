@@ -131,7 +131,7 @@ Public Class RptMT0910_S_Out
 
     End Sub
 
-    Private Sub RptMT0910_S_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptMT0910_S_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
 
         Dim ColumnsCnt As Integer = gdtbMain.Columns.Count
         Dim FieldsCnt As Integer = 0

@@ -319,7 +319,7 @@ Partial Public Class mFrmMT0910
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
 
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
@@ -672,18 +672,18 @@ Partial Public Class mFrmMT0910
     Private Sub subCommand_処理()
         With gFrmプリント範囲
             If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then
-                If gudtCommandData(C_店舗).mstrConnand = Nothing Then
+                If gudtCommandData(C_店舗).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
-                ElseIf IsNumeric(gudtCommandData(C_店舗).mstrConnand) = False Then
+                ElseIf IsNumeric(gudtCommandData(C_店舗).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
-                ElseIf CInt(gudtCommandData(C_店舗).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(C_店舗).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
 
                 Else
-                    Select Case CInt(gudtCommandData(C_店舗).mstrConnand)
+                    Select Case CInt(gudtCommandData(C_店舗).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
                         Case 2
@@ -921,15 +921,15 @@ Partial Public Class mFrmMT0910
         For intI As Integer = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
     End Sub
@@ -2836,15 +2836,15 @@ Partial Public Class mFrmMT0910
     Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
         Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
 
-        Dim frm発注 As mFrmRptPrint
+        Dim frmRptPrint As mFrmRptPrint
 
-        frm発注 = New mFrmRptPrint
+        frmRptPrint = New mFrmRptPrint
 
         ' While mblnFrmChg_Cancel is True, the radio and check handlers return at once, so control
         ' changes made here have no side effects. The flag is cleared at the end.
         mblnFrmChg_Cancel = True
 
-        Dim frmMT0910 As FrmMT0910_設定
+        Dim frm設定 As FrmMT0910_設定
 
 
         frmPDM = gFrmプリント範囲
@@ -2855,11 +2855,11 @@ Partial Public Class mFrmMT0910
             .CntFP.cntsubFP_Disp(5)
             Select Case e
                 Case C_F設定
-                    frmMT0910 = New FrmMT0910_設定
+                    frm設定 = New FrmMT0910_設定
 
-                    frmMT0910.ShowDialog()
+                    frm設定.ShowDialog()
 
-                    frmMT0910 = Nothing
+                    frm設定 = Nothing
 
                     .CntFP.cntsubFP_Disp(C_F終了)
 
