@@ -614,15 +614,15 @@ Partial Public Class mFrmMT0910
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
             .CntHP.mcntHP_Disp()
 
-            .Fkey(1) = True
-            .Fkey(3) = True
-            .Fkey(5) = False
-            .Fkey(6) = False
-            .Fkey(7) = False
-            .Fkey(8) = False
-            .Fkey(12) = True
-            .Fkey(13) = True
-            .Fkey(17) = True
+            .Fkey(C_F終了) = True
+            .Fkey(C_F中止) = True
+            .Fkey(C_F印刷) = False
+            .Fkey(C_F即印刷) = False
+            .Fkey(C_FＰＤＦ) = False
+            .Fkey(C_FＣＳＶ) = False
+            .Fkey(C_F実行) = True
+            .Fkey(C_F担当) = True
+            .Fkey(C_F設定) = True
             .subFkey_Function()
             ' This is the default closing day, set by the day rule at the top of this routine.
             gudt項目Data(C_レポート).mlngInitFrom = intDay '対象締日
@@ -672,18 +672,18 @@ Partial Public Class mFrmMT0910
     Private Sub subCommand_処理()
         With gFrmプリント範囲
             If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then
-                If gudtCommandData(C_店舗).mstrCommand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
-                ElseIf IsNumeric(gudtCommandData(C_店舗).mstrCommand) = False Then
+                ElseIf IsNumeric(gudtCommandData(1).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
-                ElseIf CInt(gudtCommandData(C_店舗).mstrCommand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
 
 
                 Else
-                    Select Case CInt(gudtCommandData(C_店舗).mstrCommand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
                         Case 2
@@ -958,25 +958,23 @@ Partial Public Class mFrmMT0910
             .mstrHeaderNm16 = strData(16)
 
             .mstrHeaderNm17 = strData(17)
-            ' Positions 18 to 30 are read through C_ constants for their numbers alone: C_商品T is
-            ' 18, and C_レジT is 30.
-            .mstrHeaderNm18 = strData(C_商品T)
-            .mstrHeaderNm19 = strData(C_得意先F)
-            .mstrHeaderNm20 = strData(C_得意先T)
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
 
-            .mstrHeaderNm21 = strData(C_担当者F)
-            .mstrHeaderNm22 = strData(C_担当者T)
-            .mstrHeaderNm23 = strData(C_クラスF)
-            .mstrHeaderNm24 = strData(C_クラスT)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
 
-            .mstrHeaderNm25 = strData(C_委託F)
-            .mstrHeaderNm26 = strData(C_委託T)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
 
-            .mstrHeaderNm27 = strData(C_レポートF)
-            .mstrHeaderNm28 = strData(C_レポートT)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
 
-            .mstrHeaderNm29 = strData(C_レジF)
-            .mstrHeaderNm30 = strData(C_レジT)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
 
         End With
     End Sub
@@ -1008,23 +1006,22 @@ Partial Public Class mFrmMT0910
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            ' Uses the same index constants as the header converter.
-            .mstrchkNm3 = strData(C_商品T)
+            .mstrchkNm3 = strData(18)
 
-            .mblnchkNm4Flag = CBool(strData(C_得意先F))
-            .mintchkNm4_X = CInt(strData(C_得意先T))
-            .mintchkNm4_Y = CInt(strData(C_担当者F))
-            .mstrchkNm4 = strData(C_担当者T)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
 
-            .mblnchkNm5Flag = CBool(strData(C_クラスF))
-            .mintchkNm5_X = CInt(strData(C_クラスT))
-            .mintchkNm5_Y = CInt(strData(C_委託F))
-            .mstrchkNm5 = strData(C_委託T)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
 
-            .mblnchkNm6Flag = CBool(strData(C_レポートF))
-            .mintchkNm6_X = CInt(strData(C_レポートT))
-            .mintchkNm6_Y = CInt(strData(C_レジF))
-            .mstrchkNm6 = strData(C_レジT)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
         End With
 
@@ -1056,22 +1053,22 @@ Partial Public Class mFrmMT0910
             .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
             .mintchkNm3_Y = CInt(strData(17))
-            .mstrchkNm3 = strData(C_商品T)
+            .mstrchkNm3 = strData(18)
 
-            .mblnchkNm4Flag = CBool(strData(C_得意先F))
-            .mintchkNm4_X = CInt(strData(C_得意先T))
-            .mintchkNm4_Y = CInt(strData(C_担当者F))
-            .mstrchkNm4 = strData(C_担当者T)
+            .mblnchkNm4Flag = CBool(strData(19))
+            .mintchkNm4_X = CInt(strData(20))
+            .mintchkNm4_Y = CInt(strData(21))
+            .mstrchkNm4 = strData(22)
 
-            .mblnchkNm5Flag = CBool(strData(C_クラスF))
-            .mintchkNm5_X = CInt(strData(C_クラスT))
-            .mintchkNm5_Y = CInt(strData(C_委託F))
-            .mstrchkNm5 = strData(C_委託T)
+            .mblnchkNm5Flag = CBool(strData(23))
+            .mintchkNm5_X = CInt(strData(24))
+            .mintchkNm5_Y = CInt(strData(25))
+            .mstrchkNm5 = strData(26)
 
-            .mblnchkNm6Flag = CBool(strData(C_レポートF))
-            .mintchkNm6_X = CInt(strData(C_レポートT))
-            .mintchkNm6_Y = CInt(strData(C_レジF))
-            .mstrchkNm6 = strData(C_レジT)
+            .mblnchkNm6Flag = CBool(strData(27))
+            .mintchkNm6_X = CInt(strData(28))
+            .mintchkNm6_Y = CInt(strData(29))
+            .mstrchkNm6 = strData(30)
 
         End With
 
@@ -1098,8 +1095,7 @@ Partial Public Class mFrmMT0910
             .mintNnsMaxByte = CInt(strData(15))
             .mintCopyFlag = CInt(strData(16))
             .mstrMemo1 = strData(17)
-            ' C_商品T is 18, the Memo2 position.
-            .mstrMemo2 = strData(C_商品T)
+            .mstrMemo2 = strData(18)
         End With
 
     End Sub
@@ -1465,9 +1461,9 @@ Partial Public Class mFrmMT0910
             objKeys(4) = CInt(dROW.Item("GREGNO"))
             objKeys(5) = CInt(dROW.Item("GDENP"))
             ' Key part 6 must be built the same way as KUBN in subMain_Insert_前伝票Denp: GDKUBN when
-            ' GKUBN equals C_レジT, which is 30. Otherwise Find misses the existing row and Rows.Add
+            ' GKUBN is 30 (a payment). Otherwise Find misses the existing row and Rows.Add
             ' throws on the duplicate key.
-            If CInt(dROW.Item("GKUBN")) = C_レジT Then
+            If CInt(dROW.Item("GKUBN")) = 30 Then
                 objKeys(6) = CInt(dROW.Item("GDKUBN"))
             Else
                 objKeys(6) = CInt(dROW.Item("GKUBN"))
@@ -1494,9 +1490,8 @@ Partial Public Class mFrmMT0910
         Dim dROW As DataRow
 
         dROW = gdtbMain.NewRow()
-        ' C_F終了 is 1, so this row is keyed and sorted as a detail row, not as the customer's TYPE
-        ' 0 total.
-        dROW.Item("TYPE") = C_F終了
+        ' TYPE 1 keys and sorts this row as a detail row, not as the customer's TYPE 0 total.
+        dROW.Item("TYPE") = 1
         dROW.Item("KYAKUCD") = lngKyaku
         dROW.Item("SDATE") = CInt(Row.Item("GDATE"))
         dROW.Item("TENPO") = CInt(Row.Item("GTENPO"))       '店舗
@@ -1504,7 +1499,7 @@ Partial Public Class mFrmMT0910
         dROW.Item("DENP") = CInt(Row.Item("GDENP"))      '伝票番号
 
 
-        If CInt(Row.Item("GKUBN")) = C_レジT Then
+        If CInt(Row.Item("GKUBN")) = 30 Then
             dROW.Item("KUBN") = CInt(Row.Item("GDKUBN"))
         Else
             dROW.Item("KUBN") = CInt(Row.Item("GKUBN"))
@@ -1539,14 +1534,14 @@ Partial Public Class mFrmMT0910
         Dim dROW As DataRow
 
         dROW = gdtbMain.NewRow()
-        dROW.Item("TYPE") = C_F終了
+        dROW.Item("TYPE") = 1
         dROW.Item("KYAKUCD") = lngKyaku
         dROW.Item("SDATE") = CInt(Row.Item("GDATE"))
         dROW.Item("TENPO") = CInt(Row.Item("GTENPO"))       '店舗
         dROW.Item("REGNO") = CInt(Row.Item("GREGNO"))      '取引先
         dROW.Item("DENP") = CInt(Row.Item("GDENP"))      '伝票番号
 
-        If CInt(Row.Item("GKUBN")) = C_レジT Then
+        If CInt(Row.Item("GKUBN")) = 30 Then
             dROW.Item("KUBN") = CInt(Row.Item("GDKUBN"))
         Else
             dROW.Item("KUBN") = CInt(Row.Item("GKUBN"))
@@ -1564,13 +1559,13 @@ Partial Public Class mFrmMT0910
             If CDec(Row.Item("U_ZZAN_TAX")) = 0 Then
             Else
                 dROW = gdtbMain.NewRow()
-                dROW.Item("TYPE") = C_F終了
+                dROW.Item("TYPE") = 1
                 dROW.Item("KYAKUCD") = lngKyaku
                 dROW.Item("SDATE") = CInt(Row.Item("GDATE"))
                 dROW.Item("TENPO") = CInt(Row.Item("GTENPO"))       '店舗
                 dROW.Item("REGNO") = CInt(Row.Item("GREGNO"))      '取引先
                 dROW.Item("DENP") = CInt(Row.Item("GDENP"))      '伝票番号
-                If CInt(Row.Item("GKUBN")) = C_レジT Then
+                If CInt(Row.Item("GKUBN")) = 30 Then
                     dROW.Item("KUBN") = CInt(Row.Item("GDKUBN"))
                 Else
                     dROW.Item("KUBN") = CInt(Row.Item("GKUBN"))
@@ -1652,7 +1647,7 @@ Partial Public Class mFrmMT0910
             objKeys(3) = CInt(dROW.Item("GTENPO"))
             objKeys(4) = CInt(dROW.Item("GREGNO"))
             objKeys(5) = CInt(dROW.Item("GDENP"))
-            If CInt(dROW.Item("GKUBN")) = C_レジT Then
+            If CInt(dROW.Item("GKUBN")) = 30 Then
                 objKeys(6) = CInt(dROW.Item("GDKUBN"))
             Else
                 objKeys(6) = CInt(dROW.Item("GKUBN"))
@@ -1681,13 +1676,13 @@ Partial Public Class mFrmMT0910
         Dim dROW As DataRow
 
         dROW = gdtbMain.NewRow()
-        dROW.Item("TYPE") = C_F終了
+        dROW.Item("TYPE") = 1
         dROW.Item("KYAKUCD") = lngKyaku
         dROW.Item("SDATE") = CInt(Row.Item("GDATE"))
         dROW.Item("TENPO") = CInt(Row.Item("GTENPO"))       '店舗
         dROW.Item("REGNO") = CInt(Row.Item("GREGNO"))      '取引先
         dROW.Item("DENP") = CInt(Row.Item("GDENP"))      '伝票番号
-        If CInt(Row.Item("GKUBN")) = C_レジT Then
+        If CInt(Row.Item("GKUBN")) = 30 Then
             dROW.Item("KUBN") = CInt(Row.Item("GDKUBN"))
         Else
             dROW.Item("KUBN") = CInt(Row.Item("GKUBN"))
@@ -1723,13 +1718,13 @@ Partial Public Class mFrmMT0910
         Dim dRw As DataRow
         dRw = gdtbMain.NewRow()
 
-        dRw("TYPE") = C_F終了
+        dRw("TYPE") = 1
         dRw("KYAKUCD") = lngKyaku
         dRw("SDATE") = CInt(ROW.Item("GDATE"))
         dRw("TENPO") = CInt(ROW.Item("GTENPO"))       '店舗
         dRw("REGNO") = CInt(ROW.Item("GREGNO"))      '取引先
         dRw("DENP") = CInt(ROW.Item("GDENP"))      '伝票番号
-        If CInt(ROW.Item("GKUBN")) = C_レジT Then
+        If CInt(ROW.Item("GKUBN")) = 30 Then
             dRw("KUBN") = CInt(ROW.Item("GDKUBN"))
         Else
             dRw("KUBN") = CInt(ROW.Item("GKUBN"))
@@ -1749,13 +1744,13 @@ Partial Public Class mFrmMT0910
 
                 dRw = gdtbMain.NewRow()
 
-                dRw("TYPE") = C_F終了
+                dRw("TYPE") = 1
                 dRw("KYAKUCD") = lngKyaku
                 dRw("SDATE") = CInt(ROW.Item("GDATE"))
                 dRw("TENPO") = CInt(ROW.Item("GTENPO"))       '店舗
                 dRw("REGNO") = CInt(ROW.Item("GREGNO"))      '取引先
                 dRw("DENP") = CInt(ROW.Item("GDENP"))      '伝票番号
-                If CInt(ROW.Item("GKUBN")) = C_レジT Then
+                If CInt(ROW.Item("GKUBN")) = 30 Then
                     dRw("KUBN") = CInt(ROW.Item("GDKUBN"))
                 Else
                     dRw("KUBN") = CInt(ROW.Item("GKUBN"))
@@ -2861,7 +2856,7 @@ Partial Public Class mFrmMT0910
 
                     frm設定 = Nothing
 
-                    .CntFP.cntsubFP_Disp(C_F終了)
+                    .CntFP.cntsubFP_Disp(1)
 
 
                 Case C_F終了
@@ -2934,10 +2929,10 @@ Partial Public Class mFrmMT0910
 
                     Case C_レポートF             '締日
                         intW検索 = .txtレポートFrom.Text
-                        ' C_レジF is 29, so the first test accepts 1 to 28, and 88 and 99 are the
+                        ' The first test accepts 1 to 28, and 88 and 99 are the
                         ' only other values allowed. Example: 15, 88 and 99 pass; 0, 29 and 31 are
                         ' rejected.
-                        If (intW検索 > 0 And intW検索 < C_レジF) Or intW検索 = 88 Or intW検索 = 99 Then
+                        If (intW検索 > 0 And intW検索 < 29) Or intW検索 = 88 Or intW検索 = 99 Then
                             Call Sub日付設定処理()
 
                             ' 88 turns on customer designation and asks for a start date. A fixed
