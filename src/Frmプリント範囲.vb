@@ -139,7 +139,6 @@ Namespace Global.Frmプリント範囲
         Public txt店舗From, txt店舗To, txt年月From, txt年月To, txt日付From, txt日付To As NnsTextBox.NnsTextBox
         Public txt得意先From, txt得意先To, txtレポートFrom, txtレポートTo As NnsTextBox.NnsTextBox
         Public cbo日付From As New ComboBox
-        Public lbl得意先 As Label
         Public chk1_1, chk1_2, chk1_3, chk1_4, chk1_5, chk1_6 As CheckBox
         Public chk2_1, chk2_2, chk2_3, chk2_4, chk2_5, chk2_6 As CheckBox
         Public rbn1_1, rbn1_2, rbn1_3, rbn1_4, rbn1_5, rbn1_6 As RadioButton
@@ -179,7 +178,6 @@ Namespace Global.Frmプリント範囲
             txt日付From = mtxt(5) : txt日付To = mtxt(6)
             txt得意先From = mtxt(19) : txt得意先To = mtxt(20)
             txtレポートFrom = mtxt(27) : txtレポートTo = mtxt(28)
-            lbl得意先 = mlbl(10)
             cbo日付From.Visible = False
             cbo日付From.Width = 20
             Me.Controls.Add(cbo日付From)

@@ -7,7 +7,6 @@ Public Class RptMT0910_S_Out
     Inherits DataDynamics.ActiveReports.ActiveReport
 
     Dim mintI As Integer = 0
-    Dim i As Integer = 1
     Dim mintGyo As Integer                     '行
     Dim mintDataMax As Integer                 '現在のデーターテーブル数
     ''' <summary>
@@ -132,9 +131,6 @@ Public Class RptMT0910_S_Out
     End Sub
 
     Private Sub RptMT0910_S_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-
-        Dim ColumnsCnt As Integer = gdtbMain.Columns.Count
-        Dim FieldsCnt As Integer = 0
 
         If mintI > mintDitailMax - 1 Then
             eArgs.EOF = True
@@ -343,7 +339,7 @@ Public Class RptMT0910_S_Out
             fsBmp = New System.IO.FileStream(strFileName_Bmp, IO.FileMode.Open, IO.FileAccess.Read)
             ' Image.FromStream needs its stream for as long as the image is in use, so a copy is
             ' shown, and the image read and its stream are closed.
-            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(CType(fsBmp, IO.Stream))
+            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(fsBmp)
                 Me.Image.Image = New System.Drawing.Bitmap(img)
             End Using
             fsBmp.Close()
@@ -357,7 +353,7 @@ Public Class RptMT0910_S_Out
             Me.txtFAX.Visible = False
             fsJpg = New System.IO.FileStream(strFileName_Jpg, IO.FileMode.Open, IO.FileAccess.Read)
             ' The same rule as the bitmap branch applies: a copy is shown, and the stream is closed.
-            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(CType(fsJpg, IO.Stream))
+            Using img As System.Drawing.Image = System.Drawing.Image.FromStream(fsJpg)
                 Me.Image.Image = New System.Drawing.Bitmap(img)
             End Using
             fsJpg.Close()

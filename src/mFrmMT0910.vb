@@ -2084,8 +2084,6 @@ Partial Public Class mFrmMT0910
         Dim intI As Integer
         Dim lngKyaku As Long
 
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
-        frmPDM = gFrmプリント範囲
         With gobjCommDB
             If .FncGET_MSG(37, 37) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -2093,7 +2091,7 @@ Partial Public Class mFrmMT0910
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End With
 
-        With frmPDM
+        With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = gKYAKU_Max + 1
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
@@ -2109,7 +2107,7 @@ Partial Public Class mFrmMT0910
             '店コード０を作成
             Call subMain_Insert_New(lngKyaku)
 
-            With frmPDM
+            With gFrmプリント範囲
                 .CntFP.mcntFPintPbar(1) = intI + 1
                 .CntFP.cntsubFP_Disp(6)
             End With
@@ -2123,7 +2121,7 @@ Partial Public Class mFrmMT0910
             End If
         Next
 
-        With frmPDM
+        With gFrmプリント範囲
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""
@@ -2334,8 +2332,6 @@ Partial Public Class mFrmMT0910
         Dim intI As Integer
         Dim lngKyaku As Long
 
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
-        frmPDM = gFrmプリント範囲
         With gobjCommDB
             If .FncGET_MSG(37, 37) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -2343,7 +2339,7 @@ Partial Public Class mFrmMT0910
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End With
 
-        With frmPDM
+        With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = gKYAKU_Max + 1
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
@@ -2357,7 +2353,7 @@ Partial Public Class mFrmMT0910
             '店コード０を作成
             Call subMain_Insert_New(lngKyaku)
 
-            With frmPDM
+            With gFrmプリント範囲
                 .CntFP.mcntFPintPbar(1) = intI + 1
                 .CntFP.cntsubFP_Disp(6)
             End With
@@ -2376,7 +2372,7 @@ Partial Public Class mFrmMT0910
             End If
         Next
 
-        With frmPDM
+        With gFrmプリント範囲
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""
@@ -2829,7 +2825,6 @@ Partial Public Class mFrmMT0910
     ''' Handles the range form's function keys: settings, exit, cancel and run.
     ''' </summary>
     Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
 
         Dim frmRptPrint As mFrmRptPrint
 
@@ -2842,8 +2837,7 @@ Partial Public Class mFrmMT0910
         Dim frm設定 As FrmMT0910_設定
 
 
-        frmPDM = gFrmプリント範囲
-        With frmPDM
+        With gFrmプリント範囲
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""
@@ -2899,17 +2893,13 @@ Partial Public Class mFrmMT0910
     End Sub
 
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim intINDEX As Integer
-        intINDEX = e
-        Select Case intINDEX
+        Select Case e
             Case C_レポートF
         End Select
 
     End Sub
 
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
-        Dim intINDEX As Integer
         Dim intW検索 As Integer
 
         If gFrmプリント範囲 Is Nothing Then
@@ -2917,12 +2907,10 @@ Partial Public Class mFrmMT0910
         End If
 
 
-        frmPDM = gFrmプリント範囲
-        With frmPDM
+        With gFrmプリント範囲
             If .mblnChk_Cancel = False Then
 
-                intINDEX = e
-                Select Case intINDEX
+                Select Case e
                     Case C_年月F
                         Call Sub日付設定処理()
                         gFrmプリント範囲.txtレポートFrom.Focus()
@@ -2964,18 +2952,14 @@ Partial Public Class mFrmMT0910
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn1Chg(ByVal e As Integer)
-        Dim intIndex As Integer
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
 
         If mblnFrmChg_Cancel = True Then
             Exit Sub
         End If
 
-        intIndex = e
-        frmPDM = gFrmプリント範囲
 
-        With frmPDM
-            Select Case intIndex
+        With gFrmプリント範囲
+            Select Case e
                 Case 1
                     ' The billing list has no item detail, so chk2_1 is cleared and locked while
                     ' rbn1_1 is chosen.
@@ -2995,18 +2979,14 @@ Partial Public Class mFrmMT0910
         End With
     End Sub
     Public Sub gFrmプリント範囲_Rbn2Chg(ByVal e As Integer)
-        Dim intIndex As Integer
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
 
         If mblnFrmChg_Cancel = True Then
             Exit Sub
         End If
 
-        intIndex = e
-        frmPDM = gFrmプリント範囲
 
-        With frmPDM
-            Select Case intIndex
+        With gFrmプリント範囲
+            Select Case e
 
                 Case 1
                 Case 2
@@ -3018,14 +2998,12 @@ Partial Public Class mFrmMT0910
 
     End Sub
     Public Sub gFrmプリント範囲_Rbn3Chg(ByVal e As Integer)
-        Dim intIndex As Integer
 
         If mblnFrmChg_Cancel = True Then
             Exit Sub
         End If
 
-        intIndex = e
-        Select Case intIndex
+        Select Case e
 
             Case 4
             Case 5
@@ -3037,20 +3015,16 @@ Partial Public Class mFrmMT0910
 
     End Sub
     Public Sub gFrmプリント範囲_Chk1Chg(ByVal e As Integer)
-        Dim intIndex As Integer
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
 
         If mblnFrmChg_Cancel = True Then
             Exit Sub
         End If
 
-        intIndex = e
-        Select Case intIndex
+        Select Case e
 
             Case C_チェック1 '得意先チェック
 
-                frmPDM = gFrmプリント範囲
-                With frmPDM
+                With gFrmプリント範囲
                     ' Unchecked means all customers, from 0 to 9999999999999.
                     If .chk1_1.Checked = False Then
                         .txt得意先From.Text = "0"
@@ -3072,14 +3046,12 @@ Partial Public Class mFrmMT0910
     End Sub
 
     Public Sub gFrmプリント範囲_Chk2Chg(ByVal e As Integer)
-        Dim intIndex As Integer
 
         If mblnFrmChg_Cancel = True Then
             Exit Sub
         End If
 
-        intIndex = e
-        Select Case intIndex
+        Select Case e
 
             Case C_チェック1 '得意先チェック
 
@@ -3097,12 +3069,10 @@ Partial Public Class mFrmMT0910
 
     Private Sub Sub日付設定処理()
         Dim intYYYYMM As Integer
-        Dim frmPDM As Frmプリント範囲.mFrmプリント範囲
         Dim intW検索 As Integer
-        frmPDM = gFrmプリント範囲
 
 
-        With frmPDM
+        With gFrmプリント範囲
             intYYYYMM = Replace(.txt年月From.Text, "/", "")
             intW検索 = .txtレポートFrom.Text
 
@@ -3163,14 +3133,12 @@ Partial Public Class mFrmMT0910
 
         Dim lngCCDFrom As Long
         Dim lngCCDTo As Long
-        Dim strKyaku As String = gFrmプリント範囲.lbl得意先.Text
 
         Fnc実行条件チェック = True
 
 
         lngCCDFrom = CLng(gFrmプリント範囲.txt得意先From.Text)
         lngCCDTo = CLng(gFrmプリント範囲.txt得意先To.Text)
-        strKyaku = Replace(strKyaku, "*", "")
         ' 88 selects ad hoc billing: every customer in range is taken and the From to To dates are
         ' used. Any other value filters customers by closing day and reads by the end date only.
         If CInt(gFrmプリント範囲.txtレポートFrom.Text) = 88 Then   '随時請求の場合
@@ -3315,9 +3283,7 @@ Partial Public Class mFrmMT0910
     Private Sub sub範囲日付を取得する(ByVal intNo As Integer, ByVal intJ As Integer)
         Dim intS検索 As Integer
         Dim intE検索 As Integer
-        Dim lngKyaku As Long
 
-        lngKyaku = gKYAKU_Item(intJ).lngKYAKU
         intS検索 = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")
         intE検索 = Replace(gFrmプリント範囲.txt日付To.Text, "/", "")
         ' The same screen dates apply to every customer. Example: 2024/04/20 becomes 20240420.
